@@ -459,6 +459,8 @@ Module Module1
         ' Errors while building or saving the log are ignored, so logging never replaces the error
         ' being reported.
         On Error Resume Next
+        ' Every reported error ends the run as failed, also one thrown before the pen started.
+        MSS_Result = 1
 
         Dim xmlDoc As New XmlDocument
         Dim xmlDecl As XmlDeclaration = xmlDoc.CreateXmlDeclaration("1.0", "UTF-8", Nothing)
