@@ -375,9 +375,10 @@ Module Module1
         xmlDoc.Save(filename + savename)
 
         filename = My.Application.Info.DirectoryPath.ToString + "\RFID.exe"
-        ' The relative path is passed with "true"; outside the admin title, the current TagID is
-        ' added as well.
-        savename = savename + " true"
+        ' The relative path is passed in quotes, which keep its backslash where arguments are
+        ' split by shell rules, with "true"; outside the admin title, the current TagID is added
+        ' as well.
+        savename = """" + savename + """ true"
         If Form1.Text <> "MemoryMotor2.0 Adminversion" Then
             savename = savename + " " + TagID.ToString()
         End If
@@ -402,7 +403,7 @@ Module Module1
         sr.Close()
         ' The first output line is the tag ID. Non-numeric output leaves TagID at 0, which counts
         ' as failure, and that line is shown in the message.
-        Dim msg As String = Split(ptrecv, vbCrLf)(0)
+        Dim msg As String = ptrecv.Split(vbCrLf.ToCharArray())(0)
         If IsNumeric(msg) Then
             TagID = CInt(msg)
         Else
