@@ -70,6 +70,27 @@ Public Class MemoryMotorTests
     End Sub
 
     <Fact>
+    Public Sub OpenXml_KeepsLongValues_AndDropsOnlyWholeCustomerCodes()
+        Dim strIni As String = strDir + "RFIDDatenstruktur.ini"
+        Dim bytesIni() As Byte = File.ReadAllBytes(strIni)
+        Dim strLong As New String("A"c, 300)
+        Try
+            ' A customer code 4 that stands inside the listed code 40.
+            INI.Schreiben("Kundensaetze", "KSs", "4 40 41 42 43", strIni)
+            INI.Schreiben("StrukturKodier", "KDNR", "4", strIni)
+            INI.Schreiben("Verwendung", "4", "Kunde", strIni)
+            File.WriteAllText(strDir + "kdnr.xml", "<?xml version=""1.0"" encoding=""UTF-8""?><Kundendaten><item><KDNR>7</KDNR>" &
+                "<KUNDE>" & strLong & "</KUNDE></item></Kundendaten>")
+            Form.Oeffnen(strDir + "kdnr.xml")
+            Assert.Equal({"|KDNR|7", "Kunde|KUNDE|" & strLong, "Anlage|ANLAGE|", "KKS-Nr.|KKS|", "Ort|ORT|"}, Rows(Form.DataGridView2))
+            Assert.Empty(Rows(Form.DataGridView5))
+            Assert.Equal(6 + 4 + 303, DSLang)
+        Finally
+            File.WriteAllBytes(strIni, bytesIni)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WriteString_IsTheReverseOfOpening()
         Form.Oeffnen(strDir + "open.xml")
         Assert.Equal(String.Join(ChrW(StrSeperator), {"IDNR=4711", "POLVAR=4/B/400/50", "KUNDE=Stadtwerke", "ANLAGE=", "KKS=", "ORT=",

@@ -38,6 +38,7 @@ Public Class Form1
         ' The first output line is the tag ID on success, else the error message.
         Dim msg As String = p.StandardOutput.ReadToEnd().Split(vbCrLf.ToCharArray())(0)
         p.WaitForExit()
+        p.Dispose()
         If IsNumeric(msg) Then
             ' The file names begin with the time, so the greatest is the newest.
             Oeffnen(IO.Directory.GetFiles(strPfad + "READED", "*.xml").Max())

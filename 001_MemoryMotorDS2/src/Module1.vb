@@ -148,7 +148,7 @@ Module Module1
         '------------------
         Dim Strucrow As Byte
         Dim Dekoderegion As String = ""
-        Dim lenDS As Byte
+        Dim lenDS As Integer
         ' Lower bounds for the highest maintenance and rebuild codes; codes found in the XML can
         ' only raise them.
         Dim lenDStyp As Byte = 100
@@ -184,8 +184,6 @@ Module Module1
                         ReDim Preserve GesamtDS(3, Strucrow)
                         GesamtDS(0, Strucrow) = Dekoderegion 'Dekodernamen ,StrucKode , GesamtDS(x,y) x= Sparte y= Reihe 'wz 03.03.11
                         GesamtDS(1, Strucrow) = xr.Value 'Wert übergeben NAMES
-                        ' lenDS is a Byte, so a value longer than 255 characters throws an
-                        ' OverflowException.
                         lenDS = Len(GesamtDS(1, Strucrow))
                         If lenDS > 0 Then
                             ' Each non-empty value adds its length plus 3; for example, a
@@ -203,8 +201,9 @@ Module Module1
                         aerr = GesamtDS(3, Strucrow)
                         Select Case aerr
                             Case "Kunde" 'Auswertung der Datenstrukturverwendung
-                                ' Drops this code from the list of customer fields still missing.
-                                strKSs = Replace(strKSs, Dekoderegion, "") 'abziehen
+                                ' Drops this whole code from the list of customer fields still
+                                ' missing, and not a part of a longer code.
+                                strKSs = Replace(" " + strKSs + " ", " " + Dekoderegion + " ", " ") 'abziehen
 
                             Case "Wartung"
                                 ' Maintenance and rebuild codes are numeric. A non-numeric code or
@@ -401,6 +400,7 @@ Module Module1
         Dim sr As IO.StreamReader = p.StandardOutput
         Dim ptrecv As String = sr.ReadToEnd()
         sr.Close()
+        p.Dispose()
         ' The first output line is the tag ID. Non-numeric output leaves TagID at 0, which counts
         ' as failure, and that line is shown in the message.
         Dim msg As String = ptrecv.Split(vbCrLf.ToCharArray())(0)
