@@ -31,9 +31,9 @@ Public Class RfidTests
         File.WriteAllText(strDir + "in.xml", "<?xml version=""1.0"" encoding=""UTF-8""?><Kundendaten><item>" & strItems & "</item></Kundendaten>")
     End Sub
 
-    Private Function Run(ByVal strArgs As String, Optional ByVal strTagFile As String = Nothing) As String()
+    Private Function Run(ByVal strArgs As String) As String()
         Dim info As New ProcessStartInfo(strDir + "RFID.exe", strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        info.EnvironmentVariables("IIDDRV_TAG") = If(strTagFile, strTag)
+        info.EnvironmentVariables("IIDDRV_TAG") = strTag
         Using p As Process = Process.Start(info)
             Dim lines() As String = p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
             p.WaitForExit()
@@ -89,12 +89,15 @@ Public Class RfidTests
     End Sub
 
     <Theory>
-    <InlineData("", "tag.bin", "RFID.exe kann nur mit bis zu drei Argumenten gerufen werden!")>
-    <InlineData("fehlt.xml TRUE", "tag.bin", "fehlt.xml wurde nicht gefunden!")>
-    <InlineData("FALSE", "kein.bin", "PEN-Fehler: 36 Der TAG hat keine gültige ID!")>
-    <InlineData("FALSE", "tag.bin", "Die DS Version ist nicht bekannt!")>
-    Public Sub Errors_AnswerOne_AndLeaveAnErrorFile(ByVal strArgs As String, ByVal strTagFile As String, ByVal strMessage As String)
-        Dim lines() As String = Run(strArgs, strDir + strTagFile)
+    <InlineData("", "", "RFID.exe kann nur mit bis zu drei Argumenten gerufen werden!")>
+    <InlineData("fehlt.xml TRUE", "", "fehlt.xml wurde nicht gefunden!")>
+    <InlineData("FALSE", Nothing, "PEN-Fehler: 36 Der TAG hat keine gültige ID!")>
+    <InlineData("FALSE", "", "Die DS Version ist nicht bekannt!")>
+    <InlineData("FALSE", "  1.10", "Der PEN konnte nicht gelesen werden! Falscher Datensatz!")>
+    Public Sub Errors_AnswerOne_AndLeaveAnErrorFile(ByVal strArgs As String, ByVal strMemory As String, ByVal strMessage As String)
+        ' Nothing: no tag in the field. "  1.10": a version the reader accepts but has no decoder for.
+        If strMemory Is Nothing Then File.Delete(strTag) Else Tag(strMemory)
+        Dim lines() As String = Run(strArgs)
         Assert.Equal(2, lines.Length)
         Assert.EndsWith(strMessage, lines(0))
         Assert.Equal("1", lines(1))

@@ -406,6 +406,9 @@ Module Module1
                         strChunk = strChunk & Chr(byteDelim)
                     End If
                 Next TMP
+            Case Else
+                ' An accepted version with no decoder here is a failed read, not an empty one.
+                MSS_Result = 1
         End Select
         Return strChunk
     End Function
@@ -511,7 +514,7 @@ Module Module1
         Dim pbyte(8) As Byte
         Dim lnghandle As Integer
         Dim pPort As SerialPort
-        Dim intCnt As Byte
+        Dim intCnt As Integer
         Dim txtCOM As String
         Dim RetVal As StringBuilder
 
@@ -553,7 +556,7 @@ Module Module1
                 If MSS_Result = 0 Then MSS_Result = c_read_reader_id(lnghandle, pbyte)
                 If MSS_Result = 0 Then
                     ' The working port is saved so the next start tries it first.
-                    INI.Schreiben("System", "COM", Right(txtCOM, 1), strPath_INI)
+                    INI.Schreiben("System", "COM", Mid(txtCOM, 4), strPath_INI)
                     Exit For
                 End If
             Next
