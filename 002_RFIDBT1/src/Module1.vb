@@ -59,7 +59,7 @@ Module Module1
 
 
 #Region "Variablen"
-    Private Const SystemMask_iIDG As Byte = &H8S
+    Private Const SystemMask_iIDG As Byte = &H8
     Private Const Frequenz As UShort = 1356  '125 kHz oder 13.56 MHz
     Const tag_length As UShort = 2000      'tag size =2kb
     Const WUSeperator As Byte = &HB6      'Standardseparator für WUtool
@@ -88,14 +88,14 @@ Module Module1
 #Region "TagID"
     Public Function TagID() As Byte
         Dim idbuffer(8) As Byte
-        Dim tmp As Byte
+        Dim intTry As Byte
         Dim intCount As Integer
         Dim txtID As String = ""
 
         C_Set_Timeout(1000)
         ' Retries up to 11 times while c_identify returns &H24; any other error ends the loop at
         ' once.
-        For tmp = 0 To 10
+        For intTry = 0 To 10
             MSS_Result = c_identify(idbuffer)
             If MSS_Result = 0 Then
                 For intCount = 0 To 7
@@ -105,7 +105,7 @@ Module Module1
                         ' The first three identifier bytes form the numeric tag ID, big-endian, so
                         ' 01 02 03 gives &H010203 = 66051. intTagID is not cleared here; Main
                         ' calls TagID once.
-                        intTagID = intTagID * &H100S + Identifier(intCount)
+                        intTagID = intTagID * &H100 + Identifier(intCount)
                     Else
                         txtID = txtID & CStr(Identifier(intCount))
                     End If
@@ -158,15 +158,15 @@ Module Module1
     End Function
 
 
-   ''' <summary>
-   ''' Rounds up to a multiple of 8 and caps the result at 512. 13 gives 16, and 600 gives 512.
-   ''' </summary>
-   Public Function Teil(ByVal int11 As UShort) As UShort
-        Dim int22 As UShort
-        int22 = CInt(Math.Ceiling(int11 / 8))
-        int22 = int22 * 8
-        int22 = Math.Min(int22, 512)
-        Return int22
+    ''' <summary>
+    ''' Rounds up to a multiple of 8 and caps the result at 512. 13 gives 16, and 600 gives 512.
+    ''' </summary>
+    Public Function Teil(ByVal intLen As UShort) As UShort
+        Dim intResult As UShort
+        intResult = CInt(Math.Ceiling(intLen / 8))
+        intResult = intResult * 8
+        intResult = Math.Min(intResult, 512)
+        Return intResult
     End Function
 
     Public Function LesenDS() As Short
@@ -175,7 +175,7 @@ Module Module1
         Dim intSTARTPOS As UShort
         Dim intReadLen As UShort = 0
         Dim TeilByteArray() As Byte
-        Dim intHalf As UShort
+        Dim intVersion As UShort
         Dim readvar As UShort
         Dim intCount As UShort
 
@@ -208,10 +208,10 @@ Module Module1
             ' section.
             If InStr(strDSLANG, "1.2") > 0 Then strDSLANG = "1.2"
 
-            For intHalf = 1 To 4
-                If strDSLANG = Choose(intHalf, "1.09", "1.10", "1.11", "1.2") Then
+            For intVersion = 1 To 4
+                If strDSLANG = Choose(intVersion, "1.09", "1.10", "1.11", "1.2") Then
                     Exit For
-                ElseIf intHalf = 4 Then
+                ElseIf intVersion = 4 Then
                     Throw New System.IO.IOException("Die DS Version ist nicht bekannt!")
                 End If
             Next
@@ -298,8 +298,8 @@ Module Module1
         Next
         'Datenlänge festlegen , lasten chunk errechnen und startpos festlegen
         intReadLen = intDSLANG
-        lastchunk = CInt(((intReadLen - 1) \ 512) + 1)
-        readvar = Math.Round(CDbl(intReadLen / lastchunk))
+        lastchunk = ((intReadLen - 1) \ 512) + 1
+        readvar = Math.Round(intReadLen / lastchunk)
         readvar = Teil(readvar)
         intSTARTPOS = 0
         ReDim TeilByteArray(readvar - 1)
@@ -326,8 +326,8 @@ Module Module1
     Public Function DecoderDS() As String
         Dim intDSLANG As UShort
         Dim intStartPos As UShort
-        Dim intTmp3 As UShort
-        Dim StrKodier As String = ""
+        Dim intPos As UShort
+        Dim strKodier As String = ""
         Dim strChunk As String = ""
         Dim delimFlag As Boolean
 
@@ -341,27 +341,27 @@ Module Module1
             'Zuweisung von Decoderanweisungen 
             Case "DS2.0"
                 strChunk = "DSLANG="
-                For intTMP As UShort = 1 To 4
-                    strChunk = strChunk & tag_ALL(intTMP)
+                For intDigit As UShort = 1 To 4
+                    strChunk = strChunk & tag_ALL(intDigit)
                 Next
                 ' A byte right after a delimiter is a field code looked up in StrukturDekodier,
                 ' unless it is "=", which ends the code. Value bytes are copied as characters up
                 ' to the next delimiter, so a value cannot contain the delimiter byte. The loop
                 ' runs to intDSLANG, one past the last delimiter, and that byte is appended too.
-                For intTmp3 = 5 To intDSLANG
+                For intPos = 5 To intDSLANG
                     If delimFlag Then
-                        If tag_ALL(intTmp3) = Asc("=") Then
+                        If tag_ALL(intPos) = Asc("=") Then
                             strChunk = strChunk & "="
                             delimFlag = False
                         Else
                             Dim RetVal As New StringBuilder(50)
-                            INI.Lesen("StrukturDekodier", tag_ALL(intTmp3), "", RetVal, RetVal.Capacity, strPath_INI)
+                            INI.Lesen("StrukturDekodier", tag_ALL(intPos), "", RetVal, RetVal.Capacity, strPath_INI)
                             strChunk = strChunk & RetVal.ToString
                             RetVal = Nothing
                         End If
                     Else
-                        If tag_ALL(intTmp3) = byteDelim Then delimFlag = True
-                        strChunk = strChunk & Chr(tag_ALL(intTmp3))
+                        If tag_ALL(intPos) = byteDelim Then delimFlag = True
+                        strChunk = strChunk & Chr(tag_ALL(intPos))
                     End If
                 Next
             Case "DS1.2"
@@ -374,38 +374,38 @@ Module Module1
                 ' Each key from 1 to 47 of section DS1.2 has the form "NAME,w1,w2,...". Sub-fields
                 ' of those widths are read one after another from tag_ALL(0) on. They are joined
                 ' with WUSeperator for names starting with WART, and with two spaces otherwise.
-                For TMP As Byte = 1 To 47
+                For intKey As Byte = 1 To 47
                     Dim RetVal As New StringBuilder(50)
-                    INI.Lesen("DS1.2", CStr(TMP), "", RetVal, RetVal.Capacity, strPath_INI)
+                    INI.Lesen("DS1.2", CStr(intKey), "", RetVal, RetVal.Capacity, strPath_INI)
                     strKodier = RetVal.ToString
                     RetVal = Nothing
-                    Dim array11() As String = strKodier.Split(",")
-                    Dim tmp1 As String = ""
-                    For tmp33 As Byte = 1 To CInt(array11.Length) - 1
+                    Dim arrKodier() As String = strKodier.Split(",")
+                    Dim strFeld As String = ""
+                    For intTeil As Byte = 1 To arrKodier.Length - 1
                         strKodier = ""
-                        For intTmp3 = intStartPos To intStartPos + (CInt(array11(tmp33)) - 1)
-                            strKodier = strKodier & Chr(tag_ALL(intTmp3))
+                        For intPos = intStartPos To intStartPos + (CInt(arrKodier(intTeil)) - 1)
+                            strKodier = strKodier & Chr(tag_ALL(intPos))
                         Next
-                        ' After the For, intTmp3 is one past the last byte read, which is where
+                        ' After the For, intPos is one past the last byte read, which is where
                         ' the next sub-field starts. A width of 0 leaves the position unchanged.
-                        intStartPos = intTmp3
-                        If tmp33 > 1 Then
-                            tmp1 = tmp1 & IIf(Left(array11(0), 4) = "WART", Chr(WUSeperator), "  ")
+                        intStartPos = intPos
+                        If intTeil > 1 Then
+                            strFeld = strFeld & IIf(Left(arrKodier(0), 4) = "WART", Chr(WUSeperator), "  ")
                         End If
-                        tmp1 = tmp1 & Trim(strKodier)
-                    Next tmp33
-                    tmp1 = Trim(tmp1)
+                        strFeld = strFeld & Trim(strKodier)
+                    Next intTeil
+                    strFeld = Trim(strFeld)
 
-                    ' A field is kept only if its text is longer than array11.Length - 2, the
+                    ' A field is kept only if its text is longer than arrKodier.Length - 2, the
                     ' number of separators. With three widths, a result of two characters or fewer
                     ' is dropped; this drops WART fields whose sub-fields are all blank.
-                    If tmp1.Length > array11.Length - 2 Then
-                        strChunk = strChunk & array11(0)
+                    If strFeld.Length > arrKodier.Length - 2 Then
+                        strChunk = strChunk & arrKodier(0)
                         strChunk = strChunk & "="
-                        strChunk = strChunk & tmp1
+                        strChunk = strChunk & strFeld
                         strChunk = strChunk & Chr(byteDelim)
                     End If
-                Next TMP
+                Next intKey
             Case Else
                 ' An accepted version with no decoder here is a failed read, not an empty one.
                 MSS_Result = 1
@@ -423,7 +423,7 @@ Module Module1
         Dim xmlItem As XmlElement = xmlDoc.CreateElement("item")
         xmlDoc.DocumentElement.PrependChild(xmlItem)
 
-        Dim strLIne() As String = Split(strDS, Chr(CInt(CStr(byteDelim))))
+        Dim strLIne() As String = Split(strDS, Chr(byteDelim))
 
         Dim strPath As String = strPath_EXE + "READED"
         If Not System.IO.Directory.Exists(strPath) Then
@@ -513,22 +513,21 @@ Module Module1
         Dim bKann As Boolean
         Dim pbyte(8) As Byte
         Dim lnghandle As Integer
-        Dim pPort As SerialPort
         Dim intCnt As Integer
         Dim txtCOM As String
         Dim RetVal As StringBuilder
 
-        Dim PortNames() As String = System.IO.Ports.SerialPort.GetPortNames()
+        Dim PortNames() As String = SerialPort.GetPortNames()
         bKann = False
 
         RetVal = New StringBuilder(16)
         INI.Lesen("System", "PORT", "", RetVal, RetVal.Capacity, strPath_INI)
-        If RetVal Is Nothing Then Return &H63S
+        If RetVal Is Nothing Then Return &H63
         PortType = RetVal.ToString
         ' These setup calls return 0 on success; any other value makes StartPen return &H43.
-        If c_set_interface_type(Frequenz) Then Return &H43S
-        If C_Set_Timeout(1000) Then Return &H43S
-        If c_set_system_mask(SystemMask_iIDG) Then Return &H43S
+        If c_set_interface_type(Frequenz) Then Return &H43
+        If C_Set_Timeout(1000) Then Return &H43
+        If c_set_system_mask(SystemMask_iIDG) Then Return &H43
         ' Ports durchsuchen . COM1 evtl. RS232 geht nicht ! s.Manual iIDG 15.03.2010 S.39
 
         INI.Lesen("System", "COM", "", RetVal, RetVal.Capacity, strPath_INI)
@@ -548,8 +547,7 @@ Module Module1
 
         If MSS_Result <> 0 Then
             For intCnt = 0 To UBound(PortNames)
-                pPort = New SerialPort(PortNames(intCnt))
-                txtCOM = pPort.PortName
+                txtCOM = PortNames(intCnt)
                 If txtCOM = "COM1" Then Continue For
                 bKann = IIf(c_set_port_type(PortType, txtCOM) = PortType, True, False)
                 If bKann = True Then MSS_Result = c_initialize()
