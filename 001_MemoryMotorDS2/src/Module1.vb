@@ -64,18 +64,18 @@ Module Module1
 
         With Form1
             ' strRes is reused; each Lesen call overwrites it before ToString is read.
-            INI.Lesen((strSystemsprache), "TSB0", "", strRes, strRes.Capacity, strFil) 'LANG
+            INI.Lesen(strSystemsprache, "TSB0", "", strRes, strRes.Capacity, strFil) 'LANG
             .LangToolStripMenuItem1.Text = strRes.ToString()
-            INI.Lesen((strSystemsprache), "TSB1", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "TSB1", "", strRes, strRes.Capacity, strFil)
             .VersionswechselToolStripMenuItem.Text = strRes.ToString()
 
-            INI.Lesen((strSystemsprache), "B1", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "B1", "", strRes, strRes.Capacity, strFil)
             .Button1.Text = strRes.ToString()
-            INI.Lesen((strSystemsprache), "B2", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "B2", "", strRes, strRes.Capacity, strFil)
             .Button2.Text = strRes.ToString()
-            INI.Lesen((strSystemsprache), "B3", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "B3", "", strRes, strRes.Capacity, strFil)
             .Button3.Text = strRes.ToString()
-            INI.Lesen((strSystemsprache), "B4", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "B4", "", strRes, strRes.Capacity, strFil)
             .Button4.Text = strRes.ToString()
 
             INI.Lesen(strSystemsprache, "LB1", "", strRes, strRes.Capacity, strFil) 'Listenanzeige DS
@@ -84,56 +84,56 @@ Module Module1
             strLB2 = strRes.ToString()
 
             With .TabControl1
-                INI.Lesen((strSystemsprache), "TP1", "", strRes, strRes.Capacity, strFil)
+                INI.Lesen(strSystemsprache, "TP1", "", strRes, strRes.Capacity, strFil)
                 .TabPages.Item(1).Text = strRes.ToString()
-                INI.Lesen((strSystemsprache), "TP2", "", strRes, strRes.Capacity, strFil)
+                INI.Lesen(strSystemsprache, "TP2", "", strRes, strRes.Capacity, strFil)
                 .TabPages.Item(2).Text = strRes.ToString()
-                INI.Lesen((strSystemsprache), "TP3", "", strRes, strRes.Capacity, strFil)
+                INI.Lesen(strSystemsprache, "TP3", "", strRes, strRes.Capacity, strFil)
                 .TabPages.Item(3).Text = strRes.ToString()
-                INI.Lesen((strSystemsprache), "TP4", "", strRes, strRes.Capacity, strFil)
+                INI.Lesen(strSystemsprache, "TP4", "", strRes, strRes.Capacity, strFil)
                 .TabPages.Item(4).Text = strRes.ToString()
-                INI.Lesen((strSystemsprache), "TP5", "", strRes, strRes.Capacity, strFil)
+                INI.Lesen(strSystemsprache, "TP5", "", strRes, strRes.Capacity, strFil)
                 .TabPages.Item(5).Text = strRes.ToString()
-                INI.Lesen((strSystemsprache), "TP6", "", strRes, strRes.Capacity, strFil)
+                INI.Lesen(strSystemsprache, "TP6", "", strRes, strRes.Capacity, strFil)
                 ' TP6 labels tab 0, while TP1 to TP5 label tabs 1 to 5.
                 .TabPages.Item(0).Text = strRes.ToString()
             End With
 
             ' One key labels the matching column in several grids, so all grids show the same
             ' header.
-            INI.Lesen((strSystemsprache), "DGVC1", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC1", "", strRes, strRes.Capacity, strFil)
             .DataGridViewTextBoxColumn13.HeaderText = strRes.ToString()
             .Column1.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn1.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn4.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn7.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn10.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC2", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC2", "", strRes, strRes.Capacity, strFil)
             .DataGridViewTextBoxColumn14.HeaderText = strRes.ToString()
             .Column2.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn2.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn5.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn8.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn11.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC3", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC3", "", strRes, strRes.Capacity, strFil)
             .DataGridViewTextBoxColumn15.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn3.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn12.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC31", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC31", "", strRes, strRes.Capacity, strFil)
             .Column3.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC32", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC32", "", strRes, strRes.Capacity, strFil)
             .Column4.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC33", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC33", "", strRes, strRes.Capacity, strFil)
             .Column5.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC34", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC34", "", strRes, strRes.Capacity, strFil)
             .Column6.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC4", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC4", "", strRes, strRes.Capacity, strFil)
             .DataGridViewTextBoxColumn6.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn9.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC5", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC5", "", strRes, strRes.Capacity, strFil)
             .Column7.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn16.HeaderText = strRes.ToString()
-            INI.Lesen((strSystemsprache), "DGVC6", "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(strSystemsprache, "DGVC6", "", strRes, strRes.Capacity, strFil)
             .Column8.HeaderText = strRes.ToString()
             .DataGridViewTextBoxColumn17.HeaderText = strRes.ToString()
         End With
@@ -161,7 +161,6 @@ Module Module1
         Dim strFil As String = My.Application.Info.DirectoryPath.ToString + "\RFIDDatenstruktur.ini"
         INI.Lesen("System", "LANG", "", strRes, strRes.Capacity, strFil)
         Dim SysLang As String = strRes.ToString()
-        Dim aerr As String
 
         '-----------------------------FIN---------------------------------
         INI.Lesen("Kundensaetze", "KSs", "", strRes, strRes.Capacity, strFil)
@@ -198,8 +197,7 @@ Module Module1
                         GesamtDS(2, Strucrow) = strRes.ToString()
                         INI.Lesen("Verwendung", Dekoderegion, "", strRes, strRes.Capacity, strFil)
                         GesamtDS(3, Strucrow) = strRes.ToString()
-                        aerr = GesamtDS(3, Strucrow)
-                        Select Case aerr
+                        Select Case GesamtDS(3, Strucrow)
                             Case "Kunde" 'Auswertung der Datenstrukturverwendung
                                 ' Drops this whole code from the list of customer fields still
                                 ' missing, and not a part of a longer code.
@@ -232,16 +230,16 @@ Module Module1
 
         Dim aSeps() As String = {" "} 'Split for leere
         ' RemoveEmptyEntries drops the blanks left behind by Replace.
-        Dim [aS]() As String = strKSs.Split(aSeps, StringSplitOptions.RemoveEmptyEntries)
+        Dim aKSs() As String = strKSs.Split(aSeps, StringSplitOptions.RemoveEmptyEntries)
         Strucrow = UBound(GesamtDS, 2) + 1 'Datenstruktur geht los bei 0 letzter Eintrag Laenge
         ' Grows the array so Strucrow through Strucrow + UBound hold one row per code in aS.
-        ReDim Preserve GesamtDS(3, Strucrow + UBound([aS])) '+series 
-        For lenDS = 0 To UBound([aS])
-            INI.Lesen("StrukturDekodier", [aS](lenDS), "", strRes, strRes.Capacity, strFil)
+        ReDim Preserve GesamtDS(3, Strucrow + UBound(aKSs)) '+series 
+        For lenDS = 0 To UBound(aKSs)
+            INI.Lesen("StrukturDekodier", aKSs(lenDS), "", strRes, strRes.Capacity, strFil)
             GesamtDS(0, Strucrow) = strRes.ToString()
-            INI.Lesen(SysLang, [aS](lenDS), "", strRes, strRes.Capacity, strFil)
+            INI.Lesen(SysLang, aKSs(lenDS), "", strRes, strRes.Capacity, strFil)
             GesamtDS(2, Strucrow) = strRes.ToString()
-            INI.Lesen("Verwendung", [aS](lenDS), "", strRes, strRes.Capacity, strFil)
+            INI.Lesen("Verwendung", aKSs(lenDS), "", strRes, strRes.Capacity, strFil)
             GesamtDS(3, Strucrow) = strRes.ToString()
             ' Rows added by ReDim hold Nothing, which equals "" here. Empty maintenance and
             ' rebuild rows get a first entry of separator plus today's date.
@@ -268,7 +266,7 @@ Module Module1
                     Case "Wartung"
 
                         ' A limit of 3 keeps any further separators inside the third part.
-                        Dim a() As String = Split(CStr(GesamtDS(1, Strucrow)), Chr(WUSeperator), 3)
+                        Dim a() As String = Split(GesamtDS(1, Strucrow), Chr(WUSeperator), 3)
 
                         Select Case a.Length
                             Case 1
@@ -284,7 +282,7 @@ Module Module1
 
                     Case "Umbau"
 
-                        Dim a() As String = Split(CStr(GesamtDS(1, Strucrow)), Chr(WUSeperator), 3)
+                        Dim a() As String = Split(GesamtDS(1, Strucrow), Chr(WUSeperator), 3)
 
                         Select Case a.Length
                             Case 1
@@ -310,7 +308,7 @@ Module Module1
 
                     Case "PolVar"
                         ' Split into at most 4 parts; a fourth part keeps any further "/".
-                        Dim a() As String = Split(CStr(GesamtDS(1, Strucrow)), PolVarSeperator, 4)
+                        Dim a() As String = Split(GesamtDS(1, Strucrow), PolVarSeperator, 4)
 
                         Select Case a.Length
                             Case 1
@@ -332,7 +330,7 @@ Module Module1
 
         End With
         '-------------------------------------------Sprache offen-----------
-        If DSLang = 0 Then DSLang = CShort(lenDSLang) 'Weil als interner 1. gesehen wird
+        If DSLang = 0 Then DSLang = lenDSLang 'Weil als interner 1. gesehen wird
         ' Runs only after all grids are filled.
         Form1.ProzV()
     End Sub
@@ -355,12 +353,12 @@ Module Module1
         Dim listDS() As String = strDS.Split(ChrW(StrSeperator))
         Dim tempItem As String
         For Each tempItem In listDS 'tempItem one DSString
-            Dim adel As UInt16 = InStr(tempItem, "=")
-            ' adel > 1 skips entries with no "=" or an empty name. A name that is not a valid XML
+            Dim intPos As UInt16 = InStr(tempItem, "=")
+            ' intPos > 1 skips entries with no "=" or an empty name. A name that is not a valid XML
             ' name makes CreateElement throw.
-            If adel > 1 Then
-                Dim xmlNode As XmlElement = xmlDoc.CreateElement(Left(tempItem, adel - 1))
-                Dim xmlValueNode As XmlText = xmlDoc.CreateTextNode(Mid(tempItem, adel + 1))
+            If intPos > 1 Then
+                Dim xmlNode As XmlElement = xmlDoc.CreateElement(Left(tempItem, intPos - 1))
+                Dim xmlValueNode As XmlText = xmlDoc.CreateTextNode(Mid(tempItem, intPos + 1))
 
                 xmlItemNode.AppendChild(xmlNode)
                 xmlNode.AppendChild(xmlValueNode)
